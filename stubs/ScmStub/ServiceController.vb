@@ -39,12 +39,22 @@ Namespace System.ServiceProcess
             Dim exe As String = Registry.LocalMachine.OpenSubKey(ServicesKey & "\" & ServiceName).GetValue("ImagePath")
             Process.Start("mono-service", String.Format("-l:""{0}"" -d:""{1}"" ""{2}""",
                                                         LockFile, IO.Path.GetDirectoryName(exe), exe)).WaitForExit()
+            WaitUntil(True)
         End Sub
 
         Public Sub [Stop]()
             Dim pid As Integer = RunningPid()
             If pid = 0 Then Throw New InvalidOperationException("Service " & ServiceName & " is not running.")
             Process.Start("kill", "-TERM " & pid).WaitForExit()
+            WaitUntil(False)
+        End Sub
+
+        ''' <summary>Waits up to ten seconds for the service to run, or to end.</summary>
+        Private Sub WaitUntil(ByVal running As Boolean)
+            For i As Integer = 1 To 100
+                If (RunningPid() <> 0) = running Then Return
+                Threading.Thread.Sleep(100)
+            Next
         End Sub
     End Class
 End Namespace
