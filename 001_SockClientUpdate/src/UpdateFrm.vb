@@ -32,7 +32,7 @@ Partial Public Class UpdateFrm
      ) As IntPtr
     Public Declare Function FindWindow _
     Lib "user32" Alias "FindWindowA" (
-     ByVal lclassName As String,
+     <MarshalAs(UnmanagedType.LPStr)> ByVal lclassName As String,
      ByVal windowTitle As String
  ) As Integer
     Public Const WM_CLOSE As Integer = &H10

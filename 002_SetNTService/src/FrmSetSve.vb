@@ -24,7 +24,7 @@ Public Class FrmSetSve
     Public Const WM_CLOSE = &H10
     ''''''查找WINDOWS窗口
     Public Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd As IntPtr, ByVal hWnd1 As IntPtr, ByVal lpsz As String, ByVal lpsz1 As String) As IntPtr
-    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lclassName As String, ByVal windowTitle As String) As Integer
+    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lclassName As String, ByVal windowTitle As String) As Integer
 
 
 #End Region

@@ -34,7 +34,7 @@ Public Class FrmUtl
     Declare Function PostMessage Lib "user32" Alias "PostMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As String) As Integer
     Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As String) As Integer
     Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd As IntPtr, ByVal hWnd1 As IntPtr, ByVal lpsz As String, ByVal lpsz1 As String) As IntPtr
-    Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lclassName As String, ByVal windowTitle As String) As Integer
+    Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lclassName As String, ByVal windowTitle As String) As Integer
 
     Private LocalPath As String = System.Environment.CurrentDirectory
     Private TagetPath As String = Application.StartupPath
