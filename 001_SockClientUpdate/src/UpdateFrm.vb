@@ -67,12 +67,16 @@ Partial Public Class UpdateFrm
             If LocalPath.Last <> "\" Then
                 LocalPath = LocalPath & "\"
             End If
-            Dim aMyIP As String = ""
-            aMyIP = Dns.GetHostEntry(Dns.GetHostName).AddressList.GetValue(1).ToString.Trim
-            If aMyIP.Substring(0, aMyIP.IndexOf(".")) = "10" Then
-                SrvUrl = "http://10.0.252.210/FileMagt/MellalixUpdate/"
-            Else
-                SrvUrl = "http://203.0.113.233/FileMagt/MellalixUpdate/"
+            ''Mellalix.ini 中 [Update] Url 设置了更新服务器时，直接使用它。
+            SrvUrl = GetMyINI("Update", "Url", LocalPath & "Mellalix.ini").Trim
+            If SrvUrl = "" Then
+                Dim aMyIP As String = ""
+                aMyIP = Dns.GetHostEntry(Dns.GetHostName).AddressList.GetValue(1).ToString.Trim
+                If aMyIP.Substring(0, aMyIP.IndexOf(".")) = "10" Then
+                    SrvUrl = "http://10.0.252.210/FileMagt/MellalixUpdate/"
+                Else
+                    SrvUrl = "http://203.0.113.233/FileMagt/MellalixUpdate/"
+                End If
             End If
 
             Dim aVisible As String = GetMyINI("Update", "Visible", LocalPath & "Mellalix.ini").Trim
@@ -112,8 +116,8 @@ Partial Public Class UpdateFrm
             If UpdateUseDownLoad Then
                 DownLoadFiles("UpdateDL.xml", "UpdateDL.xml")
             Else
-                If IO.File.Exists(LocalPath & "Temp\UpdateDL.xml") Then
-                    Dim cF As New IO.FileInfo(LocalPath & "Temp\UpdateDL.xml")
+                If IO.File.Exists(LocalPath & "temp\UpdateDL.xml") Then
+                    Dim cF As New IO.FileInfo(LocalPath & "temp\UpdateDL.xml")
                     cF.CopyTo(LocalPath & "UpdateDL.xml", True)
                     cF.Delete()
                 End If
