@@ -474,6 +474,7 @@ Public Class FrmSetSve
         regNameTxt.Text = AutoRunRegName
         cServiceExePathTxt.Text = ServiceExePath
         cAutoRunExePathTxt.Text = AutoRunExePath
+        xml = New CSysXML(Application.StartupPath & "\cAppCfg.xml")
 
     End Sub
 
@@ -834,7 +835,7 @@ Errh:
             Randomize
             ' The start offset is random on each call, so the same IP encodes differently each
             ' time. It is stored in clear as the first two hex digits.
-            Offset = Rnd() * 10000 Mod 255 + 1
+            Offset = Int(Rnd() * 10000) Mod 255 + 1
             Dest = Hex(Offset)
 
             If Len(Dest) = 1 Then Dest = "0" & Dest

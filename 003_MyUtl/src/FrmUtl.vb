@@ -199,7 +199,7 @@ Public Class FrmUtl
 
         If Action = "E" Then
             Randomize()
-            Range = Rnd() * 10000 Mod 255 + 1
+            Range = Int(Rnd() * 10000) Mod 255 + 1
 
             Dest = Hex(Range)
             If Len(Dest) = 1 Then Dest = "0" & Dest
