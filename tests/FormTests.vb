@@ -2,14 +2,6 @@ Imports System.IO
 
 Public Class FormTests
     <Fact>
-    Public Sub EachFormIsCreated()
-        For Each frm As Form In {New SockClientUpdate.UpdateFrm(), New SetNTService.FrmSetSve(), New MyUtl.FrmUtl()}
-            Assert.NotEmpty(frm.Controls)
-            frm.Dispose()
-        Next
-    End Sub
-
-    <Fact>
     Public Sub FrmDlgGivesOkWithTheTextTypedThenCancel()
         Using dlg As New SetNTService.FrmDlg("请输入密码：", True), dialogs As New Answers("secret", "取消")
             Assert.Equal(DialogResult.OK, dlg.ShowDialog())

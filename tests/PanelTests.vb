@@ -2,19 +2,7 @@ Imports System.IO
 Imports SetNTService
 
 Public Class PanelTests
-    Implements IDisposable
-
-    Private ReadOnly frm As FrmSetSve
-
-    Public Sub New()
-        LayOutStandIns()
-        File.Delete(ProgramDir & "cAppCfg.xml")
-        frm = Opened(Of FrmSetSve)()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        frm.Dispose()
-    End Sub
+    Inherits OpenPanel(Of FrmSetSve)
 
     <Fact>
     Public Sub PasswordIsAskedAgainUntilAdminAndCancelCloses()

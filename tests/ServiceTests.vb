@@ -2,13 +2,10 @@ Imports System.IO
 Imports SetNTService
 
 Public Class ServiceTests
-    Public Sub New()
-        LayOutStandIns()
-    End Sub
+    Inherits OpenPanel(Of FrmSetSve)
 
     <Fact>
     Public Sub InstallStartStopAndRemoveTheService()
-        Dim frm = Opened(Of FrmSetSve)()
         File.Delete(ProgramDir & "Mstx_Service_CS.log")
         Assert.Equal({"安装服务成功。"}, Click(frm, "SetServiceBtn_Click", "OK"))
         Assert.Equal({"MstxNetService该服务已经存在，不用重复安装。"}, Click(frm, "SetServiceBtn_Click", "OK"))
@@ -19,17 +16,14 @@ Public Class ServiceTests
         Assert.Equal({"卸载服务成功。"}, Click(frm, "RemoveServiceBtn_Click", "OK"))
         Assert.Equal({"MstxNetService不存在。"}, Click(frm, "RemoveServiceBtn_Click", "OK"))
         Assert.Equal("start" & vbLf & "stop" & vbLf, File.ReadAllText(ProgramDir & "Mstx_Service_CS.log"))
-        frm.Dispose()
     End Sub
 
     <Fact>
     Public Sub AnEmptyPathOrNameStopsInstallAndRemove()
-        Dim frm = Opened(Of FrmSetSve)()
         frm.cServiceExePathTxt.Text = ""
         Assert.Equal({"程序路径为空或服务名为空，无法继续安装。"}, Click(frm, "SetServiceBtn_Click", "OK"))
         frm.cServiceExePathTxt.Text = ProgramDir & "Mstx_Service_CS.exe"
         frm.SvcNameTxt.Text = ""
         Assert.Equal({"程序路径为空或服务名为空，无法继续。"}, Click(frm, "RemoveServiceBtn_Click", "OK"))
-        frm.Dispose()
     End Sub
 End Class

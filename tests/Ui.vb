@@ -94,3 +94,20 @@ Public Module Ui
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RunKey.Replace("Wow6432Node\", ""))
     End Sub
 End Module
+
+''' <summary>A panel opened past its password, with the stand-ins in place and a new cAppCfg.xml.</summary>
+Public MustInherit Class OpenPanel(Of T As {Form, New})
+    Implements IDisposable
+
+    Protected ReadOnly frm As T
+
+    Public Sub New()
+        LayOutStandIns()
+        File.Delete(ProgramDir & "cAppCfg.xml")
+        frm = Opened(Of T)()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        frm.Dispose()
+    End Sub
+End Class

@@ -2,19 +2,7 @@ Imports System.IO
 Imports MyUtl
 
 Public Class UtlTests
-    Implements IDisposable
-
-    Private ReadOnly frm As FrmUtl
-
-    Public Sub New()
-        LayOutStandIns()
-        File.Delete(ProgramDir & "cAppCfg.xml")
-        frm = Opened(Of FrmUtl)()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        frm.Dispose()
-    End Sub
+    Inherits OpenPanel(Of FrmUtl)
 
     Private Function RegFlag() As String
         Return New CSysXML(ProgramDir & "cAppCfg.xml").GetElement("Reg", "xpath")

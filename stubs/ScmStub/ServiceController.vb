@@ -35,7 +35,7 @@ Namespace System.ServiceProcess
 
         Public Sub Start()
             If RunningPid() <> 0 Then Throw New InvalidOperationException("Service " & ServiceName & " is already running.")
-            IO.File.Delete(LockFile)
+            IO.File.Delete(LockFile) ' one left by a service that ended stops mono-service
             Dim exe As String = Registry.LocalMachine.OpenSubKey(ServicesKey & "\" & ServiceName).GetValue("ImagePath")
             Process.Start("mono-service", String.Format("-l:""{0}"" -d:""{1}"" ""{2}""",
                                                         LockFile, IO.Path.GetDirectoryName(exe), exe)).WaitForExit()
@@ -77,8 +77,9 @@ Namespace System.Configuration.Install
                 ElseIf services.OpenSubKey(name) IsNot Nothing Then
                     Throw New InvalidOperationException("Service " & name & " already exists.")
                 Else
-                    services.CreateSubKey(name).SetValue("ImagePath", exe)
-                    services.CreateSubKey(name).SetValue("DisplayName", name)
+                    Dim service As RegistryKey = services.CreateSubKey(name)
+                    service.SetValue("ImagePath", exe)
+                    service.SetValue("DisplayName", name)
                 End If
             Next
         End Sub
