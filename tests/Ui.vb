@@ -49,6 +49,8 @@ End Class
 Public Module Ui
     ''' <summary>The program's folder, where the panels keep their files.</summary>
     Public ReadOnly ProgramDir As String = Application.StartupPath & "/"
+    ''' <summary>The test's own folder, where the build puts the programs and the stand-ins.</summary>
+    Public ReadOnly Built As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
     Public Const RunKey As String = "SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion\Run"
 
     ''' <summary>Shows the form; its password dialog is answered with the replies.</summary>
@@ -84,11 +86,10 @@ Public Module Ui
 
     ''' <summary>Puts the main program's and the service's stand-ins in the program's folder.</summary>
     Public Sub LayOutStandIns()
-        Dim built As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
-        For Each name In {"MstxWinClient.exe", "RmcWinClient.exe", "Mellalix.exe"}
-            File.Copy(built & "ClientStub.exe", ProgramDir & name, True)
+        For Each name In {"MstxWinClient.exe", "RmcWinClient.exe"}
+            File.Copy(Built & "ClientStub.exe", ProgramDir & name, True)
         Next
-        File.Copy(built & "Mstx_Service_CS.exe", ProgramDir & "Mstx_Service_CS.exe", True)
+        File.Copy(Built & "Mstx_Service_CS.exe", ProgramDir & "Mstx_Service_CS.exe", True)
         ' Windows always has the Run key; Mono's registry starts without it.
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RunKey)
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RunKey.Replace("Wow6432Node\", ""))

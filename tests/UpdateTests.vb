@@ -3,8 +3,7 @@ Imports System.IO
 ''' <summary>Runs SockClientUpdate.exe as the client runs it, in the client's folder.</summary>
 Public Class UpdateTests
     Private Const Nowhere As String = "http://127.0.0.1:9/"
-    Private ReadOnly built As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
-    Private ReadOnly served As String = built & "www/FileMagt/MellalixUpdate/"
+    Private ReadOnly served As String = Built & "www/FileMagt/MellalixUpdate/"
     Private ReadOnly client As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName & "/"
 
     Private Function Start(exe As String, args As String, Optional dir As String = Nothing) As Process
@@ -14,7 +13,7 @@ Public Class UpdateTests
     ''' <summary>Runs the update with this Mellalix.ini; False when it does not exit in time.</summary>
     Private Function Update(type As String, url As String, Optional args As String = "/upd") As Boolean
         File.WriteAllText(client & "Mellalix.ini", "[Update]" & vbCrLf & "Type=" & type & vbCrLf & "Visible=false" & vbCrLf & "Url=" & url & vbCrLf)
-        Using updater = Start("mono", """" & built & "SockClientUpdate.exe"" " & args, client)
+        Using updater = Start("mono", """" & Built & "SockClientUpdate.exe"" " & args, client)
             Return updater.WaitForExit(90000)
         End Using
     End Function
@@ -33,10 +32,10 @@ Public Class UpdateTests
 
     <Fact>
     Public Sub DownloadUpdateReplacesTheFilesAndRestartsTheClient()
-        File.Copy(built & "ClientStub.exe", served & "Mellalix.exe", True)
-        File.Copy(built & "ClientStub.exe", client & "Mellalix.exe")
+        File.Copy(Built & "ClientStub.exe", served & "Mellalix.exe", True)
+        File.Copy(Built & "ClientStub.exe", client & "Mellalix.exe")
         File.WriteAllText(client & "ComnUse.dll", "old")
-        Using server = Start("python3", "-m http.server 8090 --bind 127.0.0.1 --directory " & built & "www"),
+        Using server = Start("python3", "-m http.server 8090 --bind 127.0.0.1 --directory " & Built & "www"),
               running = Start("mono", client & "Mellalix.exe")
             Threading.Thread.Sleep(3000)
             Assert.True(Update("download", "http://127.0.0.1:8090/FileMagt/MellalixUpdate/"))
@@ -56,7 +55,7 @@ Public Class UpdateTests
     Public Sub LocalUpdateMovesTheFilesAlreadyInTemp()
         Directory.CreateDirectory(client & "temp")
         File.Copy(served & "UpdateDL.xml", client & "temp/UpdateDL.xml")
-        File.Copy(built & "ClientStub.exe", client & "temp/Mellalix.exe")
+        File.Copy(Built & "ClientStub.exe", client & "temp/Mellalix.exe")
         File.WriteAllText(client & "temp/ComnUse.dll", "new")
         File.WriteAllText(client & "ComnUse.dll", "old")
         Assert.True(Update("local", Nowhere))
