@@ -84,6 +84,18 @@ Public Module Ui
         Return Not shown
     End Function
 
+    ''' <summary>
+    ''' Starts the main program's stand-in from this file and stops its process, so that its window
+    ''' stays and takes no close; a minute later it is killed, if the test has not done so.
+    ''' </summary>
+    Public Function HungProgram(exe As String) As Process
+        Dim program As Process = Process.Start("mono", """" & exe & """")
+        Threading.Thread.Sleep(3000)
+        Process.Start("kill", "-STOP " & program.Id).WaitForExit()
+        Task.Delay(60000).ContinueWith(Sub(t) program.Kill())
+        Return program
+    End Function
+
     ''' <summary>Puts the main program's and the service's stand-ins in the program's folder.</summary>
     Public Sub LayOutStandIns()
         For Each name In {"MstxWinClient.exe", "RmcWinClient.exe"}

@@ -52,19 +52,37 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
-    Public Sub LocalUpdateMovesTheFilesAlreadyInTemp()
+    Public Sub LocalUpdateWithoutUrlMovesTheFilesAlreadyInTempPastAHungClient()
         Directory.CreateDirectory(client & "temp")
         File.Copy(served & "UpdateDL.xml", client & "temp/UpdateDL.xml")
         File.Copy(Built & "ClientStub.exe", client & "temp/Mellalix.exe")
         File.WriteAllText(client & "temp/ComnUse.dll", "new")
         File.WriteAllText(client & "ComnUse.dll", "old")
-        Assert.True(Update("local", Nowhere))
+        Dim hung As Process = HungProgram(Built & "ClientStub.exe")
+        Assert.True(Update("local", ""))
+        Assert.False(hung.HasExited)
+        hung.Kill()
         Assert.Equal("", Result())
         Assert.Equal("new", File.ReadAllText(client & "ComnUse.dll"))
         Assert.Equal("old", File.ReadAllText(client & "ComnUse.dll.bak"))
         Assert.True(File.Exists(client & "Mellalix.exe") AndAlso File.Exists(client & "UpdateDL.xml"))
         Assert.Empty(Directory.GetFiles(client & "temp"))
         Assert.True(EndRestartedClient())
+    End Sub
+
+    <Fact>
+    Public Sub AFileMissingOnTheServerStopsTheUpdate()
+        Dim list As String = Directory.CreateDirectory(client & "www/FileMagt/MellalixUpdate").FullName & "/"
+        File.WriteAllText(list & "UpdateDL.xml", File.ReadAllText(served & "UpdateDL.xml").Replace("ComnUse.dll", "Missing.dll"))
+        File.Copy(Built & "ClientStub.exe", list & "Mellalix.exe")
+        File.WriteAllText(client & "Missing.dll", "old")
+        Using server = Start("python3", "-m http.server 8090 --bind 127.0.0.1 --directory " & client & "www")
+            Threading.Thread.Sleep(1000)
+            Assert.True(Update("download", "http://127.0.0.1:8090/FileMagt/MellalixUpdate/"))
+            server.Kill()
+        End Using
+        Assert.Contains("404", Result())
+        Assert.Equal("old", File.ReadAllText(client & "Missing.dll"))
     End Sub
 
     <Fact>

@@ -10,7 +10,7 @@ Public Class CSysXML
         Dim aFileExit As Boolean = FileIO.FileSystem.FileExists(cFile)
         If Not aFileExit Then
             aFile = cFile
-            aSW = New StreamWriter(aFile, False, System.Text.Encoding.UTF8)
+            aSW = New StreamWriter(aFile, False, System.Text.Encoding.GetEncoding("gb2312"))
             aSW.WriteLine("<?xml version=""1.0"" encoding=""gb2312""?>")
             aSW.WriteLine("<DownFile>")
             aSW.WriteLine("  <Server>")
@@ -32,7 +32,7 @@ Public Class CSysXML
         GetElement = mXmlDoc.SelectSingleNode("//" & node).SelectSingleNode(element).InnerText.ToString
         Exit Function
 L0:
-        GetElement = "Get Xml Error."
+        GetElement = ""
     End Function
 
     Public Function SaveElement(ByVal node As String, ByVal element As String, ByVal val As String) As Boolean

@@ -4,6 +4,7 @@ Public Class DownFileCls
     Public curPath As String
     Private WithEvents myWebClient As System.Net.WebClient
     Public isCompleted As Boolean = False
+    Public cError As Exception
     Public Sub Down()
         myWebClient = New System.Net.WebClient()
         SyncLock myWebClient
@@ -15,6 +16,7 @@ Public Class DownFileCls
         Application.DoEvents()
     End Sub
     Private Sub myWebClient_DownLoadFileComleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles myWebClient.DownloadFileCompleted
+        cError = e.Error
         If e.Cancelled Then
             isCompleted = False
         Else

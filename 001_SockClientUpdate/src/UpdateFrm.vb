@@ -71,8 +71,8 @@ Partial Public Class UpdateFrm
             SrvUrl = GetMyINI("Update", "Url", LocalPath & "Mellalix.ini").Trim
             If SrvUrl = "" Then
                 Dim aMyIP As String = ""
-                aMyIP = Dns.GetHostEntry(Dns.GetHostName).AddressList.GetValue(1).ToString.Trim
-                If aMyIP.Substring(0, aMyIP.IndexOf(".")) = "10" Then
+                aMyIP = If(Array.Find(Dns.GetHostEntry(Dns.GetHostName).AddressList, Function(a) a.AddressFamily = Sockets.AddressFamily.InterNetwork)?.ToString.Trim, "")
+                If aMyIP.Split("."c)(0) = "10" Then
                     SrvUrl = "http://10.0.252.210/FileMagt/MellalixUpdate/"
                 Else
                     SrvUrl = "http://203.0.113.233/FileMagt/MellalixUpdate/"
@@ -134,6 +134,11 @@ Partial Public Class UpdateFrm
             If SrvUrl.Last <> "/" Then SrvUrl = SrvUrl & "/"
             If aFiles.Trim = "" Then aFiles = "Mellalix.exe,ComnUse.dll"
             cFiles = Split(aFiles, ",")
+            ''列表中的文件只能放在程序目录之内。
+            Dim aDir As String = IO.Path.GetFullPath(LocalPath.Replace("\", IO.Path.DirectorySeparatorChar))
+            For Each aFile As String In cFiles
+                If Not IO.Path.GetFullPath((LocalPath & aFile).Replace("\", IO.Path.DirectorySeparatorChar)).StartsWith(aDir) Then Throw New Exception("文件不在程序目录内：" & aFile)
+            Next
             cFileCount = cFiles.Length
             If UpdateUseDownLoad Then
                 Dim cDF(cFileCount) As DownFileCls
@@ -167,6 +172,9 @@ Partial Public Class UpdateFrm
                     Application.Exit()
                     Exit Sub
                 End If
+                For i = 0 To cFileCount - 1
+                    If cDF(i).cError IsNot Nothing Then Throw cDF(i).cError
+                Next
             End If
 
             CloseMyWinApp("FrmCltMain")
@@ -247,7 +255,9 @@ Partial Public Class UpdateFrm
             str1 = vbNullString
             WinApp = FindWindow(str1, cWinTitle)
 
-            Do While WinApp <> 0
+            ''窗口10秒内仍未关闭时不再等待。
+            Dim aTme As DateTime = Now
+            Do While WinApp <> 0 And (Now - aTme).TotalSeconds < 10
                 SendMessage(WinApp, WM_CLOSE, 0, 0)
                 str1 = vbNullString
                 WinApp = FindWindow(str1, cWinTitle)
