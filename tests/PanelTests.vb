@@ -44,6 +44,10 @@ Public Class PanelTests
         Assert.Equal({"主程序已经运行。"}, Click(frm, "ChkRunBtn_Click", "OK"))
         Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
         Assert.False(SeesWindow(frm, "RmcWinClientMain", False))
+        Dim hung As Process = HungProgram(ProgramDir & "RmcWinClient.exe")
+        Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
+        Assert.False(hung.HasExited)
+        hung.Kill()
     End Sub
 
     <Fact>
@@ -83,6 +87,6 @@ Public Class PanelTests
         Click(frm, "selAutoRunExe_Click", ProgramDir & "MstxWinClient.exe")
         Assert.Equal(ProgramDir & "MstxWinClient.exe", frm.cAutoRunExePathTxt.Text)
         Click(frm, "FileBrowseBtn_Click", "Personal")
-        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Personal), frm.cServiceExePathTxt.Text)
+        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\Mstx_Service_CS.exe", frm.cServiceExePathTxt.Text)
     End Sub
 End Class

@@ -8,7 +8,7 @@ Public Class CSysXML
         ' every read and save then fails.
         On Error Resume Next
         If Not FileIO.FileSystem.FileExists(cFile) Then
-            Dim fs As New StreamWriter(cFile, False, System.Text.Encoding.UTF8)
+            Dim fs As New StreamWriter(cFile, False, System.Text.Encoding.GetEncoding("gb2312"))
             fs.WriteLine("<?xml version=""1.0"" encoding=""gb2312""?>")
             fs.WriteLine("<SystemRS>")
             fs.WriteLine("  <IS>")
@@ -28,10 +28,10 @@ Public Class CSysXML
     End Sub
     Public Function GetElement(ByVal node As String, ByVal element As String) As String
         On Error GoTo L0
-        ' A missing node or element returns the text "Get Xml Error." instead of raising.
+        ' A missing node or element returns "" instead of raising.
         Return mXmlDoc.SelectSingleNode("//" & node).SelectSingleNode(element).InnerText.ToString()
 L0:
-        Return "Get Xml Error."
+        Return ""
     End Function
     Public Function SaveElement(ByVal node As String, ByVal element As String, ByVal val As String) As Boolean
         On Error GoTo L0

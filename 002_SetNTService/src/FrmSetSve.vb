@@ -292,9 +292,9 @@ Public Class FrmSetSve
     Private Sub FileBrowseBtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileBrowseBtn.Click
 
         If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then
-            ' The selected folder path replaces the box text, and Install and Remove pass that
-            ' text unchanged to InstallHelper.
-            cServiceExePathTxt.Text = FolderBrowserDialog1.SelectedPath
+            ' The box takes the service executable in the selected folder, which Install and Remove
+            ' pass unchanged to InstallHelper.
+            cServiceExePathTxt.Text = FolderBrowserDialog1.SelectedPath & "\" & ServiceFileName
         End If
 
     End Sub
@@ -371,6 +371,7 @@ Public Class FrmSetSve
 
             bRegVal = CType(mRegistryKey.GetValue(cAppName), String)
         End While
+        mRegistryKey.Close()
 
         MsgBox("成功删除。当前设置：" & bRegVal)
 
@@ -410,6 +411,7 @@ Public Class FrmSetSve
             '把程序加入系统的开机启动设置中
             mRegistryKey.SetValue(cAppName, cAppPath)
         End If
+        mRegistryKey.Close()
 
         ''保存设置。
         xml.SaveElement("Reg", "xpath", "True")
@@ -422,17 +424,18 @@ Public Class FrmSetSve
 
         Dim mRegistryKey As Microsoft.Win32.RegistryKey
 
-        mRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\wow6432node\\microsoft\\windows\\currentversion\\run", True)
+        mRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\wow6432node\\microsoft\\windows\\currentversion\\run", False)
 
 
         If System.Environment.Is64BitOperatingSystem = False Then
             ' 32位操作系统
-            mRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\microsoft\\windows\\currentversion\\run", True)
+            mRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\microsoft\\windows\\currentversion\\run", False)
         End If
         ' 64位操作系统
 
         ''取得自启动的项值。
         Dim bRegVal As String = CType(mRegistryKey.GetValue(cAppName), String)
+        mRegistryKey.Close()
 
         ''检查自启动项相应的值。
         If (bRegVal = Nothing) Then
@@ -560,10 +563,12 @@ Public Class FrmSetSve
 
             CLASSNAME = Nothing
             kk = FindWindow(CLASSNAME, cWinTitle)
-            ' Repeats until FindWindow returns 0, closing each window with this title in turn.
+            ' Repeats until FindWindow returns 0, closing each window with this title in turn, or
+            ' until ten seconds have passed, so a window that does not close ends the loop.
             ' SendMessage waits for the window to handle WM_CLOSE on each pass; PostMessage does
             ' not wait.
-            While Not (kk = 0)
+            Dim aTme As DateTime = Now
+            While Not (kk = 0) And (Now - aTme).TotalSeconds < 10
 
                 If UsePost = False Then
                     SendMessage(kk, WM_CLOSE, 0, 0)
@@ -649,8 +654,8 @@ Public Class FrmSetSve
 
     ''' <summary>
     ''' This handler fires both when RadioRmc is checked and when it is unchecked, so it also covers
-    ''' the switch to Mstx, and the RadioMstx handler stays empty. Only the three names and the
-    ''' registry name box change; both path boxes keep their text.
+    ''' the switch to Mstx, and the RadioMstx handler stays empty. The three names, the registry
+    ''' name box and the main program's path change; the service path box keeps its text.
     ''' </summary>
     Private Sub RadioRmc_CheckedChanged(sender As Object, e As EventArgs) Handles RadioRmc.CheckedChanged
         ''Use Rmc
@@ -667,6 +672,8 @@ Public Class FrmSetSve
         End If
 
         regNameTxt.Text = AutoRunRegName
+        AutoRunExePath = Application.StartupPath & "\" & exeFileName
+        cAutoRunExePathTxt.Text = AutoRunExePath
 
 
     End Sub
