@@ -36,7 +36,9 @@ Public Class UtlTests
     <Fact>
     Public Sub AutostartIsSetCheckedAndCancelled()
         Dim exe As String = ProgramDir.TrimEnd("/"c) & "\MstxWinClient.exe"
-        Microsoft.Win32.Registry.LocalMachine.OpenSubKey(RunKey, True).DeleteValue("mstxsvc", False)
+        Using run = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(RunKey, True)
+            run.DeleteValue("mstxsvc", False)
+        End Using
         Assert.Equal({"成功设置自启动（原来未设置）。当前设置为：" & exe}, Click(frm, "SetAutoStart_Click", "OK"))
         Assert.Equal("True", RegFlag())
         Assert.Equal({"已设置，当前设置为：" & exe}, Click(frm, "ChkRegtBtn_Click", "OK"))
@@ -49,12 +51,24 @@ Public Class UtlTests
     End Sub
 
     <Fact>
+    Public Sub AutostartWithoutTheRunKeyShowsTheError()
+        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(RunKey)
+        Assert.StartsWith("设置自启动出错：", Click(frm, "SetAutoStart_Click", "OK").Single())
+        Assert.StartsWith("取消自启动出错：", Click(frm, "CancelAutoStart_Click", "OK").Single())
+        Assert.Equal("", RegFlag())
+    End Sub
+
+    <Fact>
     Public Sub MainProgramIsRunCheckedAndClosed()
         Assert.Equal({"已经启动主程序。"}, Click(frm, "RunApp_Click", "OK"))
         Assert.True(SeesWindow(frm, "FrmCltMain"))
         Assert.Equal({"主程序已经运行。"}, Click(frm, "ChkRunBtn_Click", "OK"))
         Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
         Assert.Equal({"主程序未运行。要运行吗"}, Click(frm, "ChkRunBtn_Click", "No"))
+        Dim hung As Process = HungProgram(ProgramDir & "MstxWinClient.exe")
+        Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
+        Assert.False(hung.HasExited)
+        hung.Kill()
     End Sub
 
     <Fact>
@@ -62,10 +76,11 @@ Public Class UtlTests
         Dim here As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
         Try
+            Dim copier = Opened(Of FrmUtl)()
+            Assert.Equal({"文件复制完毕。"}, Click(copier, "CopyFile_Click", "OK"))
             File.WriteAllText("Setup.ini", "[Options]" & vbLf & "FileCount=2" & vbLf & "[Files]" & vbLf & "FILE0=ComnUse.dll" & vbLf & "FILE1=IONICZ~1.DLL" & vbLf)
             File.WriteAllText("ComnUse.dll", "comn")
             File.WriteAllText("IONICZ~1.DLL", "zip")
-            Dim copier = Opened(Of FrmUtl)()
             Assert.False(copier.CopyFile.Enabled)
             Assert.Equal({"文件复制完毕。"}, Click(copier, "CopyFile_Click", "OK"))
             Assert.Equal(copier.ProgressBar1.Maximum, copier.ProgressBar1.Value)

@@ -101,7 +101,7 @@ Public Class FrmUtl
                 If cFiles(i).Trim.ToLower = "snethttp.dll" Then
                     infos(i).CopyTo(cWinSysPath & "System.Net.Http.dll", True)
                 ElseIf cFiles(i).Trim.ToLower = "ionicz~1.dll" Then
-                    infos(i).CopyTo(Replace(cTargetFileNames(i), "IONICZ~1.DLL", "Ionic.Zip.dll"), True)
+                    infos(i).CopyTo(Replace(cTargetFileNames(i), "IONICZ~1.DLL", "Ionic.Zip.dll", Compare:=CompareMethod.Text), True)
                 Else
 
                     infos(i).CopyTo(cTargetFileNames(i), True)
@@ -138,9 +138,9 @@ Public Class FrmUtl
     End Sub
 
     ''' <summary>
-    ''' Finds windows by title only, since the class name is Nothing. It returns only when no window
-    ''' with this title is left. SendMessage waits for each close to be handled; PostMessage does
-    ''' not.
+    ''' Finds windows by title only, since the class name is Nothing. It returns when no window with
+    ''' this title is left, or after ten seconds. SendMessage waits for each close to be handled;
+    ''' PostMessage does not.
     ''' </summary>
     Private Sub CloseMyWinApp(ByVal cWinTitle As String, Optional UsePost As Boolean = False)
         On Error Resume Next
@@ -156,7 +156,8 @@ Public Class FrmUtl
             Wrdtext = Nothing
             lngHwnd = FindWindow(Wrdtext, cWinTitle)
 
-            Do While lngHwnd <> 0
+            Dim aTme As DateTime = Now
+            Do While lngHwnd <> 0 And (Now - aTme).TotalSeconds < 10
                 If UsePost = False Then
                     SendMessage(lngHwnd, WM_CLOSE, 0, 0)
                 Else
@@ -318,7 +319,7 @@ L0:     MsgBox("设置IP出错，稍后重试。")
 
         ' The file list is read from keys FILE0 to FILE(n-1) in the [Files] section of Setup.ini
         ' in the current directory.
-        cFileCount = GetMyINI("Options", "FileCount", LocalPath & "Setup.ini")
+        cFileCount = Val(GetMyINI("Options", "FileCount", LocalPath & "Setup.ini"))
         ReDim cFiles(cFileCount)
 
         Dim i As Integer
@@ -358,7 +359,7 @@ L0:     MsgBox("设置IP出错，稍后重试。")
     End Sub
 
     Private Sub SetMeAutoStartBySystem(ByVal cAppName As String, ByVal cAppPath As String)
-        On Error Resume Next
+        On Error GoTo L0
         Dim mregkey As Microsoft.Win32.RegistryKey
         'SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion\Run
         'SOFTWARE\Microsoft\Windows\CurrentVersion\Run
@@ -388,10 +389,13 @@ L0:     MsgBox("设置IP出错，稍后重试。")
                 MsgBox("重新成功设置自启动（原来已设置，但和现在不同）。当前设置：" & cAppPath)
             End If
         End If
+        mregkey.Close()
+        Exit Sub
+L0:     MsgBox("设置自启动出错：" & Err.Description)
     End Sub
 
     Private Sub CancelMeAutoStartBySystem(ByVal cAppName As String, ByVal cAppPath As String)
-        On Error Resume Next
+        On Error GoTo L0
         Dim mregkey As Microsoft.Win32.RegistryKey
         'SOFTWARE\Wow6432Node\Microsoft\Windows\CurrentVersion\Run
         'SOFTWARE\Microsoft\Windows\CurrentVersion\Run
@@ -405,6 +409,7 @@ L0:     MsgBox("设置IP出错，稍后重试。")
         If mregkey.GetValue(cAppName) Is Nothing Then
             xml.SaveElement("Reg", "xpath", "False")
             MsgBox("当前未设置自启动。")
+            mregkey.Close()
             Exit Sub
         End If
 
@@ -418,19 +423,22 @@ L0:     MsgBox("设置IP出错，稍后重试。")
             xml.SaveElement("Reg", "xpath", "False")
             MsgBox("成功取消自启动。")
         End If
-
+        mregkey.Close()
+        Exit Sub
+L0:     MsgBox("取消自启动出错：" & Err.Description)
     End Sub
     Public Sub ChkExeAutoStartBySystem(ByVal cAppName As String)
         Dim mregkey As Microsoft.Win32.RegistryKey
-        mregkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\wow6432node\\microsoft\\windows\\currentversion\\run", True)
+        mregkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\wow6432node\\microsoft\\windows\\currentversion\\run", False)
         Dim x64 As Boolean = System.Environment.Is64BitOperatingSystem
 
         If x64 = False Then
-            mregkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\microsoft\\windows\\currentversion\\run", True)
+            mregkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\microsoft\\windows\\currentversion\\run", False)
         End If
 
         Dim keyvalue$
         keyvalue = mregkey.GetValue(cAppName)
+        mregkey.Close()
 
         ' A missing value comes back as Nothing, which equals vbNullString here. Missing and empty
         ' values both show the "empty" message.
