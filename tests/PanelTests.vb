@@ -44,10 +44,7 @@ Public Class PanelTests
         Assert.Equal({"主程序已经运行。"}, Click(frm, "ChkRunBtn_Click", "OK"))
         Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
         Assert.False(SeesWindow(frm, "RmcWinClientMain", False))
-        Dim hung As Process = HungProgram(ProgramDir & "RmcWinClient.exe")
-        Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
-        Assert.False(hung.HasExited)
-        hung.Kill()
+        Assert.True(EndsWhileHung(ProgramDir & "RmcWinClient.exe", Sub() Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))))
     End Sub
 
     <Fact>

@@ -85,15 +85,21 @@ Public Module Ui
     End Function
 
     ''' <summary>
-    ''' Starts the main program's stand-in from this file and stops its process, so that its window
-    ''' stays and takes no close; a minute later it is killed, if the test has not done so.
+    ''' Runs the action while the main program's stand-in from this file hangs: its process is
+    ''' stopped, so that its window stays and takes no close. The stand-in is killed after the
+    ''' action, or after a minute; True when the action ended first.
     ''' </summary>
-    Public Function HungProgram(exe As String) As Process
+    Public Function EndsWhileHung(exe As String, action As Action) As Boolean
         Dim program As Process = Process.Start("mono", """" & exe & """")
         Threading.Thread.Sleep(3000)
         Process.Start("kill", "-STOP " & program.Id).WaitForExit()
         Task.Delay(60000).ContinueWith(Sub(t) program.Kill())
-        Return program
+        Try
+            action()
+            Return Not program.HasExited
+        Finally
+            If Not program.HasExited Then program.Kill()
+        End Try
     End Function
 
     ''' <summary>Puts the main program's and the service's stand-ins in the program's folder.</summary>

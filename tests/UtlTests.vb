@@ -65,10 +65,7 @@ Public Class UtlTests
         Assert.Equal({"主程序已经运行。"}, Click(frm, "ChkRunBtn_Click", "OK"))
         Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
         Assert.Equal({"主程序未运行。要运行吗"}, Click(frm, "ChkRunBtn_Click", "No"))
-        Dim hung As Process = HungProgram(ProgramDir & "MstxWinClient.exe")
-        Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))
-        Assert.False(hung.HasExited)
-        hung.Kill()
+        Assert.True(EndsWhileHung(ProgramDir & "MstxWinClient.exe", Sub() Assert.Equal({"已经关闭主程序。"}, Click(frm, "CloseApp_Click", "OK"))))
     End Sub
 
     <Fact>

@@ -137,7 +137,7 @@ Partial Public Class UpdateFrm
             ''列表中的文件只能放在程序目录之内。
             Dim aDir As String = IO.Path.GetFullPath(LocalPath.Replace("\", IO.Path.DirectorySeparatorChar))
             For Each aFile As String In cFiles
-                If Not IO.Path.GetFullPath((LocalPath & aFile).Replace("\", IO.Path.DirectorySeparatorChar)).StartsWith(aDir) Then Throw New Exception("文件不在程序目录内：" & aFile)
+                If Not IO.Path.GetFullPath(aDir & aFile.Replace("\", IO.Path.DirectorySeparatorChar)).StartsWith(aDir) Then Throw New Exception("文件不在程序目录内：" & aFile)
             Next
             cFileCount = cFiles.Length
             If UpdateUseDownLoad Then
