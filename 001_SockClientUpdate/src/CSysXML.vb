@@ -4,13 +4,10 @@ Public Class CSysXML
     Private mXmlDoc As New XmlDocument
     Public XmlFile As String
     Public Sub New(ByVal cFile As String)
-        Dim aFile As String
         Dim aSW As StreamWriter
 
-        Dim aFileExit As Boolean = FileIO.FileSystem.FileExists(cFile)
-        If Not aFileExit Then
-            aFile = cFile
-            aSW = New StreamWriter(aFile, False, System.Text.Encoding.GetEncoding("gb2312"))
+        If Not FileIO.FileSystem.FileExists(cFile) Then
+            aSW = New StreamWriter(cFile, False, System.Text.Encoding.GetEncoding("gb2312"))
             aSW.WriteLine("<?xml version=""1.0"" encoding=""gb2312""?>")
             aSW.WriteLine("<DownFile>")
             aSW.WriteLine("  <Server>")
@@ -29,7 +26,7 @@ Public Class CSysXML
 
     Public Function GetElement(ByVal node As String, ByVal element As String) As String
         On Error GoTo L0
-        GetElement = mXmlDoc.SelectSingleNode("//" & node).SelectSingleNode(element).InnerText.ToString
+        GetElement = mXmlDoc.SelectSingleNode("//" & node).SelectSingleNode(element).InnerText
         Exit Function
 L0:
         GetElement = ""

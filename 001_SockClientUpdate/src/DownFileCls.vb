@@ -15,7 +15,7 @@ Public Class DownFileCls
         UpdateFrm.ProgressBar1.Value = e.ProgressPercentage
         Application.DoEvents()
     End Sub
-    Private Sub myWebClient_DownLoadFileComleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles myWebClient.DownloadFileCompleted
+    Private Sub myWebClient_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles myWebClient.DownloadFileCompleted
         cError = e.Error
         If e.Cancelled Then
             isCompleted = False

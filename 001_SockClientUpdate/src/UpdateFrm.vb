@@ -221,20 +221,19 @@ Partial Public Class UpdateFrm
             Application.DoEvents()
         Loop
     End Sub
-    Private Function ChkDownFilesExit() As Boolean
+    Private Function ChkDownFilesExist() As Boolean
         Dim aFullSaveFileName(cFileCount) As String
         Dim aSaveFileInfo(cFileCount) As IO.FileInfo
         For i = 0 To cFileCount - 1
             aFullSaveFileName(i) = LocalPath & "temp\" & cFiles(i)
             aSaveFileInfo(i) = New System.IO.FileInfo(aFullSaveFileName(i))
-            If aSaveFileInfo(i).Exists = False Then ChkDownFilesExit = False : Exit Function
+            If aSaveFileInfo(i).Exists = False Then ChkDownFilesExist = False : Exit Function
         Next
-        ChkDownFilesExit = True
+        ChkDownFilesExist = True
     End Function
     Private Sub DownLoadFiles(ByVal DownFileName As String, ByVal SaveFileName As String)
-        Dim aUrl As String = SrvUrl
         SyncLock cWebClient
-            cWebClient.DownloadFile(New Uri(aUrl & DownFileName), LocalPath & SaveFileName)
+            cWebClient.DownloadFile(New Uri(SrvUrl & DownFileName), LocalPath & SaveFileName)
         End SyncLock
     End Sub
 
@@ -248,19 +247,16 @@ Partial Public Class UpdateFrm
     Private Sub CloseMyWinApp(Optional ByVal cWinTitle As String = "FrmCltMain")
         On Error Resume Next
         Dim WinApp As Integer
-        Dim str1 As String = vbNullString
-        WinApp = FindWindow(str1, cWinTitle)
+        WinApp = FindWindow(vbNullString, cWinTitle)
         If WinApp > 0 Then
             SendMessage(WinApp, WM_CLOSE, 0, 0)
-            str1 = vbNullString
-            WinApp = FindWindow(str1, cWinTitle)
+            WinApp = FindWindow(vbNullString, cWinTitle)
 
             ''窗口10秒内仍未关闭时不再等待。
             Dim aTme As DateTime = Now
             Do While WinApp <> 0 And (Now - aTme).TotalSeconds < 10
                 SendMessage(WinApp, WM_CLOSE, 0, 0)
-                str1 = vbNullString
-                WinApp = FindWindow(str1, cWinTitle)
+                WinApp = FindWindow(vbNullString, cWinTitle)
 
             Loop
         End If
