@@ -29,7 +29,7 @@ Public Class CSysXML
     Public Function GetElement(ByVal node As String, ByVal element As String) As String
         On Error GoTo L0
         ' A missing node or element returns "" instead of raising.
-        Return mXmlDoc.SelectSingleNode("//" & node).SelectSingleNode(element).InnerText.ToString()
+        Return mXmlDoc.SelectSingleNode("//" & node).SelectSingleNode(element).InnerText
 L0:
         Return ""
     End Function

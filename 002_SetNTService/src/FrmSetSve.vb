@@ -38,7 +38,7 @@ Public Class FrmSetSve
 
     ''服务程序名称为Mstx_Service_CS.exe。
     Dim cServiceName As String = "MstxNetService"
-    Dim ServiceFileName = "Mstx_Service_CS.exe"
+    Dim ServiceFileName As String = "Mstx_Service_CS.exe"
     Dim ServiceExePath As String = Application.StartupPath & "\" + ServiceFileName
 #End Region
     Public Sub New()
@@ -72,7 +72,7 @@ Public Class FrmSetSve
         End If
 
         ''设置好待安装服务的路径和名称后，执行install函数。
-        bNoEmpty_All = InstallWinService(cServiceName, ServiceExePath)
+        InstallWinService(cServiceName, ServiceExePath)
 
     End Sub
 
@@ -100,7 +100,7 @@ Public Class FrmSetSve
         End If
 
         ''设置好待卸载服务的 程序路径和 名称后，执行remove函数卸载服务。
-        bNoEmpty_All = RemoveWinService(cServiceName, cSvcExePath)
+        RemoveWinService(cServiceName, cSvcExePath)
 
     End Sub
 
@@ -319,8 +319,7 @@ Public Class FrmSetSve
         End If
 
         ''取得要设置的自启动项目对应的可执行程序路径名称
-        Dim bChkTxtAkServiceMSg As Boolean = (cAutoRunExePathTxt.Text = "") Or (cAutoRunExePathTxt.Text.IndexOf(ServiceFileName) <> -1)
-        If bChkTxtAkServiceMSg = True Then
+        If (cAutoRunExePathTxt.Text = "") Or (cAutoRunExePathTxt.Text.IndexOf(ServiceFileName) <> -1) Then
             MsgBox("请输入自启动程序的全路径名称,自启程序不能是NT服务程序。")
             Exit Sub
         End If
@@ -361,19 +360,19 @@ Public Class FrmSetSve
         ' 64位操作系统
 
         ''取得已有的自启项值
-        Dim bRegVal As String = CType(mRegistryKey.GetValue(cAppName), String)
+        Dim cRegVal As String = mRegistryKey.GetValue(cAppName)
 
         ' Loops until the value reads back as Nothing. VB string comparison treats Nothing and ""
         ' as equal, so an existing empty value ends the loop without being deleted. The message
         ' below always shows an empty current setting.
-        While (bRegVal <> Nothing)
+        While (cRegVal <> Nothing)
             mRegistryKey.DeleteValue(cAppName)
 
-            bRegVal = CType(mRegistryKey.GetValue(cAppName), String)
+            cRegVal = mRegistryKey.GetValue(cAppName)
         End While
         mRegistryKey.Close()
 
-        MsgBox("成功删除。当前设置：" & bRegVal)
+        MsgBox("成功删除。当前设置：" & cRegVal)
 
     End Sub
 
@@ -392,11 +391,11 @@ Public Class FrmSetSve
         ' 64位操作系统
 
         ''取得自启动的项值。
-        Dim bRegVal As String = CType(mRegistryKey.GetValue(cAppName), String)
+        Dim cRegVal As String = mRegistryKey.GetValue(cAppName)
 
         ''改变设置的指定项目的自启对应的程序路径值。
         '把程序加入系统的开机启动设置中
-        If (bRegVal = Nothing) Or (bRegVal Is Nothing) Then
+        If (cRegVal = Nothing) Or (cRegVal Is Nothing) Then
             ' "= Nothing" is also true for "", so an existing empty value is simply overwritten
             ' here.
             mRegistryKey.SetValue(cAppName, cAppPath)
@@ -434,15 +433,15 @@ Public Class FrmSetSve
         ' 64位操作系统
 
         ''取得自启动的项值。
-        Dim bRegVal As String = CType(mRegistryKey.GetValue(cAppName), String)
+        Dim cRegVal As String = mRegistryKey.GetValue(cAppName)
         mRegistryKey.Close()
 
         ''检查自启动项相应的值。
-        If (bRegVal = Nothing) Then
+        If (cRegVal = Nothing) Then
             ' A missing value and an empty value both report as not set.
             MsgBox("当前设置为空。")
         Else
-            MsgBox("已设置，当前设置为：" & bRegVal)
+            MsgBox("已设置，当前设置为：" & cRegVal)
         End If
 
     End Sub
@@ -529,13 +528,11 @@ Public Class FrmSetSve
 
     Private Function CheckMyWinApp(ByVal cWinTitle As String) As Boolean
         On Error Resume Next
-        Dim kk As Integer
-        Dim CLASSNAME As String
+        Dim lngHwnd As Integer
         CheckMyWinApp = False
-        CLASSNAME = Nothing
         '''首先获取指定窗体名称的窗体句柄。
-        kk = FindWindow(CLASSNAME, cWinTitle)
-        If kk Then
+        lngHwnd = FindWindow(Nothing, cWinTitle)
+        If lngHwnd Then
             ''找到指定名称的窗体时，
             CheckMyWinApp = True
         Else
@@ -546,39 +543,34 @@ Public Class FrmSetSve
 
     Private Sub CloseMyWinApp(ByVal cWinTitle As String, Optional ByVal UsePost As Boolean = False)
         On Error Resume Next
-        Dim kk As Integer
-        Dim CLASSNAME As String
-        kk = 0
+        Dim lngHwnd As Integer
 
-        CLASSNAME = Nothing
-        kk = FindWindow(CLASSNAME, cWinTitle)
+        lngHwnd = FindWindow(Nothing, cWinTitle)
         ''尝试向指定窗体发关闭消息，多发次消息，确保窗体关闭。
-        If kk Then
+        If lngHwnd Then
             If UsePost = False Then
-                SendMessage(kk, WM_CLOSE, 0, 0)
+                SendMessage(lngHwnd, WM_CLOSE, 0, 0)
             Else
-                PostMessage(kk, WM_CLOSE, 0, 0)
+                PostMessage(lngHwnd, WM_CLOSE, 0, 0)
 
             End If
 
-            CLASSNAME = Nothing
-            kk = FindWindow(CLASSNAME, cWinTitle)
+            lngHwnd = FindWindow(Nothing, cWinTitle)
             ' Repeats until FindWindow returns 0, closing each window with this title in turn, or
             ' until ten seconds have passed, so a window that does not close ends the loop.
             ' SendMessage waits for the window to handle WM_CLOSE on each pass; PostMessage does
             ' not wait.
             Dim aTme As DateTime = Now
-            While Not (kk = 0) And (Now - aTme).TotalSeconds < 10
+            While Not (lngHwnd = 0) And (Now - aTme).TotalSeconds < 10
 
                 If UsePost = False Then
-                    SendMessage(kk, WM_CLOSE, 0, 0)
+                    SendMessage(lngHwnd, WM_CLOSE, 0, 0)
                 Else
-                    PostMessage(kk, WM_CLOSE, 0, 0)
+                    PostMessage(lngHwnd, WM_CLOSE, 0, 0)
 
                 End If
 
-                CLASSNAME = Nothing
-                kk = FindWindow(CLASSNAME, cWinTitle)
+                lngHwnd = FindWindow(Nothing, cWinTitle)
 
             End While
         End If
@@ -588,13 +580,11 @@ Public Class FrmSetSve
     Private Function GetMyComputerIP() As System.Net.IPAddress
 
         ''获取本机计算机IP
-        Dim arrvary As IPAddress() = Net.Dns.GetHostByName(Net.Dns.GetHostName.ToString).AddressList
+        Dim ips As IPAddress() = Net.Dns.GetHostByName(Net.Dns.GetHostName).AddressList
         Dim i As Integer
-        Dim s As String = ""
-        For i = 0 To UBound(arrvary)
-            s = s & arrvary(i).ToString & vbCrLf
+        For i = 0 To UBound(ips)
             ' Keeps overwriting, so the last address in the host's list is returned.
-            GetMyComputerIP = arrvary(i)
+            GetMyComputerIP = ips(i)
         Next
 
     End Function
@@ -618,8 +608,6 @@ Public Class FrmSetSve
         Dim osVersion As System.Version = Environment.OSVersion.Version
         Dim target As New System.Version("6.2")
         Dim result As Integer = osVersion.CompareTo(target)
-
-        Dim RslStr As String
 
         If result >= 0 Then
             Console.WriteLine("当前系统是WIN8及以上版本系统。")
@@ -738,9 +726,7 @@ Public Class FrmSetSve
     Private Sub SetIPToMyINI(ByVal cIP As String, Optional ByVal cIniSetDir As String = "")
         On Error GoTo Errh
         Dim cIniPth As String
-        Dim cSvcPath As String
         cIniPth = ""
-        cSvcPath = ""
 
         ''Get IP from My INI config file.
         If cIniSetDir = "" Then
@@ -783,38 +769,22 @@ Errh:
 
     Public Function GetMyINI(ByVal mSection As String, ByVal keyword As String, Optional ByVal MyIni As String = "setup.ini") As String
         On Error Resume Next
-        Dim ss, i As Integer
-        Dim AppName As String
-        Dim KeyName As String
+        Dim i As Integer
         Dim StrOk As String
-        Dim KeyValue As String
-        Dim aIniName As String
-        Dim aFilePath As String   '那个自己创建的INI文件
-        AppName = mSection ' "FileWatch"
-        KeyName = keyword ' vbNullString
         StrOk = Space(256)
         ' The buffer is 256 spaces, and the API returns the count of characters copied, so only
         ' that prefix is kept. Longer values are cut to 255 characters, and a missing section or
         ' key gives "". A bare file name such as the default is looked up in the Windows
         ' directory, so callers here pass a full path.
-        i = GetPrivateProfileString(AppName, KeyName, "", StrOk, StrOk.Length, MyIni)
+        i = GetPrivateProfileString(mSection, keyword, "", StrOk, StrOk.Length, MyIni)
         GetMyINI = Strings.Left(StrOk, i)
         Exit Function
     End Function
     Public Sub SetMyINI(ByVal mSection As String, ByVal keyword As String, ByVal KeyValue As String, Optional ByVal MyIni As String = "setup.ini")
 
-        Dim i As Integer
-        Dim AppName As String
-        Dim KeyName As String
-        Dim StrValue As String
-        Dim aIniName As String
-        Dim aFilePath As String   '那个自己创建的INI文件
-        AppName = mSection
-        KeyName = keyword
-        StrValue = KeyValue
         ' The API creates the file, section and key when they are absent, and overwrites an
         ' existing value.
-        i = WritePrivateProfileString(AppName, KeyName, StrValue, MyIni)
+        WritePrivateProfileString(mSection, keyword, KeyValue, MyIni)
         Exit Sub
     End Sub
 
@@ -832,11 +802,9 @@ Errh:
         Dim SrcPos As Integer
         Dim SrcAsc As Integer
         Dim TmpSrcAsc As Integer
-        Dim Range As Integer
 
         KeyLen = Len(Key)
         KeyPos = 0
-        Range = 256
         Dest = ""
         If Action = "E" Then
             Randomize
