@@ -37,7 +37,7 @@ Public Class FrmUtl
     Declare Function FindWindow Lib "user32" Alias "FindWindowA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lclassName As String, ByVal windowTitle As String) As Integer
 
     Private LocalPath As String = System.Environment.CurrentDirectory
-    Private TagetPath As String = Application.StartupPath
+    Private TargetPath As String = Application.StartupPath
 
     ''' <summary>
     ''' On a 64-bit Windows this is SysWOW64, on a 32-bit one System32.
@@ -47,17 +47,17 @@ Public Class FrmUtl
     Private cFileCount As Integer
     Private cFiles() As String
 
-    Private Sub FrmSetup_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FrmUtl_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.CenterToScreen()
 
         ' Every later path is built by plain concatenation, so both folders need a trailing
         ' backslash.
         If Strings.Right(cWinSysPath, 1) <> "\" Then cWinSysPath = cWinSysPath & "\"
 
-        If Strings.Right(TagetPath, 1) <> "\" Then TagetPath = TagetPath & "\"
+        If Strings.Right(TargetPath, 1) <> "\" Then TargetPath = TargetPath & "\"
 
 
-        Dim frm As MyUtl.FrmDlg
+        Dim frm As FrmDlg
         frm = New FrmDlg("请输入密码：", True)
         Dim result = frm.ShowDialog()
         ' Cancel closes the form. OK with wrong text shows the dialog again with an error message.
@@ -74,12 +74,12 @@ Public Class FrmUtl
             End If
         End If
 
-        xml = New CSysXML(TagetPath & "cAppCfg.xml")
+        xml = New CSysXML(TargetPath & "cAppCfg.xml")
 
     End Sub
 
     ''' <summary>
-    ''' Copies each listed file from LocalPath to TagetPath, then deletes the source. Files are
+    ''' Copies each listed file from LocalPath to TargetPath, then deletes the source. Files are
     ''' moved, so a second run finds nothing. An error stops the loop at that file, and files
     ''' already moved stay moved.
     ''' </summary>
@@ -92,7 +92,7 @@ Public Class FrmUtl
             Dim i As Integer
 
             For i = 0 To cFileCount - 1
-                cTargetFileNames(i) = TagetPath & cFiles(i)
+                cTargetFileNames(i) = TargetPath & cFiles(i)
                 cSourceFileNames(i) = LocalPath & cFiles(i)
                 infos(i) = New FileInfo(cSourceFileNames(i))
 
@@ -127,8 +127,7 @@ Public Class FrmUtl
         Dim keyvalue As String
         keyvalue = Space(256)
         Dim i As Integer
-        Dim temp As String = ""
-        i = GetPrivateProfileString(mSection, keyword, temp, keyvalue, keyvalue.Length, MyIni)
+        i = GetPrivateProfileString(mSection, keyword, "", keyvalue, keyvalue.Length, MyIni)
         GetMyINI = Strings.Left(keyvalue, i)
     End Function
 
@@ -144,8 +143,7 @@ Public Class FrmUtl
     ''' </summary>
     Private Sub CloseMyWinApp(ByVal cWinTitle As String, Optional UsePost As Boolean = False)
         On Error Resume Next
-        Dim Wrdtext As String = Nothing
-        Dim lngHwnd As Integer = FindWindow(Wrdtext, cWinTitle)
+        Dim lngHwnd As Integer = FindWindow(Nothing, cWinTitle)
 
         If lngHwnd <> 0 Then
             If UsePost = False Then
@@ -153,8 +151,7 @@ Public Class FrmUtl
             Else
                 PostMessage(lngHwnd, WM_CLOSE, 0, 0)
             End If
-            Wrdtext = Nothing
-            lngHwnd = FindWindow(Wrdtext, cWinTitle)
+            lngHwnd = FindWindow(Nothing, cWinTitle)
 
             Dim aTme As DateTime = Now
             Do While lngHwnd <> 0 And (Now - aTme).TotalSeconds < 10
@@ -163,8 +160,7 @@ Public Class FrmUtl
                 Else
                     PostMessage(lngHwnd, WM_CLOSE, 0, 0)
                 End If
-                Wrdtext = Nothing
-                lngHwnd = FindWindow(Wrdtext, cWinTitle)
+                lngHwnd = FindWindow(Nothing, cWinTitle)
             Loop
 
         End If
@@ -177,8 +173,7 @@ Public Class FrmUtl
     Private Function CheckMyWinApp(ByVal cWinTitle As String) As Boolean
         On Error Resume Next
         CheckMyWinApp = False
-        Dim Wrdtext As String = Nothing
-        Dim lngHwnd As Integer = FindWindow(Wrdtext, cWinTitle)
+        Dim lngHwnd As Integer = FindWindow(Nothing, cWinTitle)
         If lngHwnd <> 0 Then
             CheckMyWinApp = True
         Else
@@ -192,7 +187,7 @@ Public Class FrmUtl
     ''' "null". Each save of the same text gives different output because the seed is random.
     ''' </summary>
     Public Function CryptED(ByVal Action As String, ByVal Src As String, Optional ByVal Key As String = "DzjkXY") As String
-        Dim KeyLen, KeyPos, SrcPos, SrcAsc, TmpSrcAsc, Range As Integer
+        Dim KeyLen, KeyPos, SrcPos, SrcAsc, TmpSrcAsc, Offset As Integer
         Dim Dest As String
         KeyPos = 0
         KeyLen = Len(Key)
@@ -200,9 +195,9 @@ Public Class FrmUtl
 
         If Action = "E" Then
             Randomize()
-            Range = Int(Rnd() * 10000) Mod 255 + 1
+            Offset = Int(Rnd() * 10000) Mod 255 + 1
 
-            Dest = Hex(Range)
+            Dest = Hex(Offset)
             If Len(Dest) = 1 Then Dest = "0" & Dest
 
             ' Each byte is shifted by the running value modulo 255, then XORed with the key, which
@@ -210,7 +205,7 @@ Public Class FrmUtl
             ' every byte depends on the one before it. Example: seed 16 and "A" (65) give 81,
             ' which is XORed with the first key character.
             For SrcPos = 1 To Len(Src)
-                SrcAsc = (Asc(Mid(Src, SrcPos, 1)) + Range) Mod 255
+                SrcAsc = (Asc(Mid(Src, SrcPos, 1)) + Offset) Mod 255
                 If KeyPos < KeyLen Then KeyPos = KeyPos + 1 Else KeyPos = 1
                 TmpSrcAsc = SrcAsc Xor Asc(Mid(Key, KeyPos, 1))
 
@@ -220,26 +215,26 @@ Public Class FrmUtl
                 ' positions. Decoding trims that space.
                 If Len(dd) < 2 Then dd = dd & Space(2 - Len(dd))
                 Dest = Dest & dd
-                Range = TmpSrcAsc
+                Offset = TmpSrcAsc
             Next
 
         ElseIf Action = "D" Then
             ' Decoding must walk the key in the same order as encoding and must chain on the
             ' encoded byte, not the decoded one.
-            Range = Val("&H" & Strings.Left(Src, 2))
+            Offset = Val("&H" & Strings.Left(Src, 2))
             For SrcPos = 3 To Len(Src) Step 2
                 SrcAsc = Val("&H" & Trim(Mid(Src, SrcPos, 2)))
                 If KeyPos < KeyLen Then KeyPos = KeyPos + 1 Else KeyPos = 1
                 TmpSrcAsc = SrcAsc Xor Asc(Mid(Key, KeyPos, 1))
                 ' This undoes the modulo wrap. Continuing the example, the XOR gives back 81, 81
                 ' is above 16, so 81 - 16 = 65 ("A").
-                If TmpSrcAsc <= Range Then
-                    TmpSrcAsc = 255 + TmpSrcAsc - Range
+                If TmpSrcAsc <= Offset Then
+                    TmpSrcAsc = 255 + TmpSrcAsc - Offset
                 Else
-                    TmpSrcAsc = TmpSrcAsc - Range
+                    TmpSrcAsc = TmpSrcAsc - Offset
                 End If
                 Dest = Dest & Chr(TmpSrcAsc)
-                Range = SrcAsc
+                Offset = SrcAsc
             Next
         Else
             Dest = "null"
@@ -304,11 +299,11 @@ L0:     MsgBox("设置IP出错，稍后重试。")
     End Sub
 
     Private Sub RunApp_Click(sender As Object, e As EventArgs) Handles RunApp.Click
-        If FileIO.FileSystem.FileExists(TagetPath & exeFileName) Then
-            Process.Start(TagetPath & exeFileName)
+        If FileIO.FileSystem.FileExists(TargetPath & exeFileName) Then
+            Process.Start(TargetPath & exeFileName)
             MsgBox("已经启动主程序。")
         Else
-            MsgBox("主程序不存在。" & TagetPath & exeFileName)
+            MsgBox("主程序不存在。" & TargetPath & exeFileName)
         End If
 
     End Sub
@@ -350,12 +345,12 @@ L0:     MsgBox("设置IP出错，稍后重试。")
 
     Private Sub SetAutoStart_Click(sender As Object, e As EventArgs) Handles SetAutoStart.Click
 
-        SetMeAutoStartBySystem(AutoRunRegName, TagetPath & exeFileName)
+        SetMeAutoStartBySystem(AutoRunRegName, TargetPath & exeFileName)
     End Sub
 
     Private Sub CancelAutoStart_Click(sender As Object, e As EventArgs) Handles CancelAutoStart.Click
 
-        CancelMeAutoStartBySystem(AutoRunRegName, TagetPath & exeFileName)
+        CancelMeAutoStartBySystem(AutoRunRegName, TargetPath & exeFileName)
     End Sub
 
     Private Sub SetMeAutoStartBySystem(ByVal cAppName As String, ByVal cAppPath As String)
@@ -483,22 +478,19 @@ L0:     MsgBox("取消自启动出错：" & Err.Description)
     ''' Returns the last entry of the host's address list, or Nothing if the list is empty.
     ''' </summary>
     Private Function GetMyComputerIP() As System.Net.IPAddress
-        Dim ds As System.Net.IPAddress
+        Dim ip As System.Net.IPAddress
 
-        Dim ips As System.Net.IPAddress() = System.Net.Dns.GetHostByName(System.Net.Dns.GetHostName.ToString()).AddressList
-        Dim strIP As String = ""
+        Dim ips As System.Net.IPAddress() = System.Net.Dns.GetHostByName(System.Net.Dns.GetHostName).AddressList
         For index As Integer = 0 To UBound(ips)
-            strIP = strIP & ips(index).ToString & Chr(13) & Chr(10)
-            ds = ips(index)
+            ip = ips(index)
         Next
 
-        Return ds
+        Return ip
 
     End Function
 
     Private Sub ChkRunBtn_Click(sender As Object, e As EventArgs) Handles ChkRunBtn.Click
-        Dim cReturn As Boolean = CheckMyWinApp(mainFormName)
-        If cReturn = True Then
+        If CheckMyWinApp(mainFormName) = True Then
             MsgBox("主程序已经运行。")
         Else
             Dim nRet As MsgBoxResult = MsgBox("主程序未运行。要运行吗", vbYesNo)
@@ -511,8 +503,7 @@ L0:     MsgBox("取消自启动出错：" & Err.Description)
     End Sub
 
     Private Sub ChkRegtBtn_Click(sender As Object, e As EventArgs) Handles ChkRegtBtn.Click
-        Dim cMySubName As String = AutoRunRegName
-        ChkExeAutoStartBySystem(cMySubName)
+        ChkExeAutoStartBySystem(AutoRunRegName)
     End Sub
 
 
