@@ -39,20 +39,33 @@ Namespace System.ServiceProcess
             Dim exe As String = Registry.LocalMachine.OpenSubKey(ServicesKey & "\" & ServiceName).GetValue("ImagePath")
             Process.Start("mono-service", String.Format("-l:""{0}"" -d:""{1}"" ""{2}""",
                                                         LockFile, IO.Path.GetDirectoryName(exe), exe)).WaitForExit()
-            WaitUntil(True)
+            WaitUntil(AddressOf Started)
         End Sub
 
         Public Sub [Stop]()
             Dim pid As Integer = RunningPid()
             If pid = 0 Then Throw New InvalidOperationException("Service " & ServiceName & " is not running.")
             Process.Start("kill", "-TERM " & pid).WaitForExit()
-            WaitUntil(False)
+            WaitUntil(Function() RunningPid() = 0)
         End Sub
 
-        ''' <summary>Waits up to ten seconds for the service to run, or to end.</summary>
-        Private Sub WaitUntil(ByVal running As Boolean)
+        ''' <summary>
+        ''' Whether the service has started: mono-service writes its lock file before OnStart, but
+        ''' catches SIGTERM (bit 0x4000 of SigCgt) only once OnStart has returned.
+        ''' </summary>
+        Private Function Started() As Boolean
+            Try
+                Return IO.File.ReadAllLines("/proc/" & RunningPid() & "/status").Any(Function(l) l.StartsWith("SigCgt:") _
+                    AndAlso (Convert.ToInt64(l.Substring(7).Trim(), 16) And &H4000) <> 0)
+            Catch ex As IO.IOException ' not running
+                Return False
+            End Try
+        End Function
+
+        ''' <summary>Waits up to ten seconds for the service to have started, or to end.</summary>
+        Private Sub WaitUntil(ByVal done As Func(Of Boolean))
             For i As Integer = 1 To 100
-                If (RunningPid() <> 0) = running Then Return
+                If done() Then Return
                 Threading.Thread.Sleep(100)
             Next
         End Sub
